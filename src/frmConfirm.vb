@@ -17,7 +17,6 @@ Public Class frmConfirm
             Dim connection As New SqlClient.SqlConnection(tbConnectionString.Text.Trim())
             Try
                 Cursor.Current = Cursors.WaitCursor
-                Me.tbMessage.Text = "接続中 ..." & vbCrLf
                 Me.Invoke(SetText, "接続中 ..." & vbCrLf)
                 connection.Open()
                 Me.Invoke(SetText, "接続成功" & vbCrLf)
