@@ -36,6 +36,13 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub MissingKeyOrValueGivesEmpty()
+        Assert.Equal("", DBInfo.getRegValue(Root & "dbconfigtester_test_ok", "DBMissing"))
+        Assert.Equal("", DBInfo.getRegValue(Root & "dbconfigtester_missing", "DBPort"))
+        Assert.Empty(DBInfo.getRegList(Root & "dbconfigtester_missing"))
+    End Sub
+
+    <Fact>
     Public Sub ProceedShowsConnectionResult()
         Dim info As New ProcessStartInfo("mono", """" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SqlServerStub.exe") & """ 14339 testdb testuser testpass")
         info.UseShellExecute = False
@@ -84,7 +91,7 @@ Public Class FormTests
     End Function
 End Class
 
-Public Class CryptAndRegistryTests
+Public Class CryptTests
     <Fact>
     Public Sub DecryptUndoesEncryptUnderCreatedKey()
         Dim key As String = Crypt.CreateKey(16)
@@ -92,9 +99,4 @@ Public Class CryptAndRegistryTests
         Assert.Equal("P@ss word", Crypt.DecryptTripleDES(key, Crypt.EncryptTripleDES(key, "P@ss word")))
     End Sub
 
-    <Fact>
-    Public Sub MissingKeyOrValueGivesEmpty()
-        Assert.Equal("", DBInfo.getRegValue("SOFTWARE\priralin.jp\dbconfigtester_missing", "DBPort"))
-        Assert.Empty(DBInfo.getRegList("SOFTWARE\priralin.jp\dbconfigtester_missing"))
-    End Sub
 End Class

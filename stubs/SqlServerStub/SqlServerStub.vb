@@ -1,6 +1,7 @@
 'SQL Server の小さな代役 (スタブ)。TDS のログインにだけ答える。
 '使い方: mono SqlServerStub.exe PORT DATABASE USER PASSWORD
 Module SqlServerStub
+    Private Const ServerName As String = "SqlServerStub"
     Private strDBName As String
     Private strUser As String
     Private strPassword As String
@@ -99,10 +100,10 @@ Module SqlServerStub
             ok = True
             'LOGINACK
             w.Write(CByte(&HAD))
-            w.Write(CUShort(10 + "SqlServerStub".Length * 2))
+            w.Write(CUShort(10 + ServerName.Length * 2))
             w.Write(CByte(1))
             w.Write(New Byte() {&H74, 0, 0, 4})
-            WriteBVarChar(w, "SqlServerStub")
+            WriteBVarChar(w, ServerName)
             w.Write(New Byte() {1, 0, 0, 0})
         End If
         Console.WriteLine("login user={0} database={1} {2}", user, dbName, IIf(ok, "ok", "failed"))
@@ -116,13 +117,13 @@ Module SqlServerStub
 
     Private Sub WriteError(ByVal w As BinaryWriter, ByVal number As Integer, ByVal message As String)
         w.Write(CByte(&HAA))
-        w.Write(CUShort(14 + (message.Length + "SqlServerStub".Length) * 2))
+        w.Write(CUShort(14 + (message.Length + ServerName.Length) * 2))
         w.Write(number)
         w.Write(CByte(1))
         w.Write(CByte(14))
         w.Write(CUShort(message.Length))
         w.Write(Encoding.Unicode.GetBytes(message))
-        WriteBVarChar(w, "SqlServerStub")
+        WriteBVarChar(w, ServerName)
         WriteBVarChar(w, "")
         w.Write(0)
     End Sub
