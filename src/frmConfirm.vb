@@ -13,15 +13,16 @@ Public Class frmConfirm
     Private Sub CheckConnection()
         '別スレッドからのコントロールアクセス
         If Me.tbMessage.InvokeRequired Then
-            Dim SetText As New SetTextCallback(AddressOf Me.CheckConnection)
-            Dim connection As New SqlClient.SqlConnection(tbConnectionString.Text.Trim())
+            Dim SetText As New SetTextCallback(AddressOf Me.tbMessage.AppendText)
+            Dim connection As New SqlClient.SqlConnection(CStr(Me.Invoke(New Func(Of String)(Function() tbConnectionString.Text.Trim()))))
             Try
                 Cursor.Current = Cursors.WaitCursor
                 Me.Invoke(SetText, "接続中 ..." & vbCrLf)
                 connection.Open()
                 Me.Invoke(SetText, "接続成功" & vbCrLf)
             Catch ex As Exception
-                Me.Invoke(SetText, "接続失敗" & vbCrLf & vbCrLf & _
+                '閉じられたフォームには表示しない
+                If Me.IsHandleCreated Then Me.Invoke(SetText, "接続失敗" & vbCrLf & vbCrLf & _
                           "[エラーメッセージ]" & vbCrLf & _
                           ex.Message)
             Finally

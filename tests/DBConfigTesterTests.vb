@@ -52,13 +52,15 @@ Public Class FormTests
             stub.StandardOutput.ReadLine()
             Dim ok As String() = Proceed("dbconfigtester_test_ok")
             Assert.Contains(";Password=testpass;", ok(0))
-            Assert.Equal("接続中 ..." & vbCrLf & "接続成功", ok(1))
+            Assert.Equal("接続中 ..." & vbCrLf & "接続成功" & vbCrLf, ok(1))
             Dim ng As String() = Proceed("dbconfigtester_test_ng")
             Assert.StartsWith("接続中 ..." & vbCrLf & "接続失敗", ng(1))
             Assert.Contains("Login failed for user 'testuser'.", ng(1))
         Finally
             stub.Kill()
         End Try
+        'Proceed 1 回につきログインは 1 回
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(stub.StandardOutput.ReadToEnd(), "login ").Count)
     End Sub
 
     '一覧で選んで Proceed を押し、frmConfirm の接続文字列と表示を返す
@@ -69,7 +71,7 @@ Public Class FormTests
         Dim result As String() = Nothing
         Dim confirm As frmConfirm = Nothing
         Dim quiet As Stopwatch = Nothing
-        'ワーカースレッドは 2 回 Invoke するので、結果が 1 秒変わらなくなってから閉じる
+        '結果が出て 1 秒変わらなくなってから閉じる
         Dim onIdle As EventHandler =
             Sub()
                 If confirm Is Nothing Then
